@@ -1,0 +1,72 @@
+Imports System
+Imports System.Web
+Imports System.Data.SqlClient:Imports System.Uri
+Imports System.Web.UI:Imports System.Web.UI.WebControls: Imports dotForumIncludes
+
+
+''' <summary>
+''' Code-behind for the start-thread page. Any unhandled error is turned into a plain apology
+''' page by Page_Error below.
+''' </summary>
+Public Class addThread : Inherits Page
+
+    ' include functions, as structured variable
+    Public myIncludes AS New includeFunctions          
+
+    ' Declare controls from the ASP.NET page markup
+    Protected psName As TextBox
+    ''' <summary>
+    ''' These protected fields are bound to the page's server controls by name, so each must
+    ''' keep the same ID as its control in the markup.
+    ''' </summary>
+    Protected psEmail As TextBox
+    Protected psSubject As TextBox
+    Protected psPost As TextBox
+            
+    Protected submitter As Button
+    Protected canceller As Button
+
+    Protected messageCenter As System.Web.UI.HtmlControls.HtmlGenericControl ' error reporting if validation fails
+
+    ' Declare variables used across more than one function
+    Public pageTitle AS String = " .: ELVONEX Asp.Net Forum 2004 :.: Start Thread "
+    Public pageDesc AS String = "ELVONEX Asp.Net Forum 2004" 
+    Public pageKeys AS String = ".net, asp.net, asp, visual basic, microsoft, elvonex, programming, server, clr, net, discussion, forum, discussion board, free, source code, open source"
+
+    ''' <summary>
+    ''' Integer, so it holds 0 until something assigns it.
+    ''' </summary>
+    Public thisTopicId As Integer
+
+    ' Page Level Functions
+
+    public Sub canceller_update(sender As Object, e As System.Web.UI.WebControls.CommandEventArgs)
+        ' An Integer renders as plain digits, so the query string needs no encoding, e.g. 42
+        ' gives "topicView.aspx?id=42".
+        Response.Redirect("topicView.aspx?id=" & thisTopicId)
+    End Sub
+    
+    ' Error Handler Function
+    Public Sub Page_Error(sender As Object, e As EventArgs) 
+
+        ' Clear Response Stream (clear out any controls etc)
+        Response.Clear()
+
+        ' And, write primitive HTML:
+        Response.Write("<html><head><title>Sorry, an Error has occured</title>" & _
+        "<link rel=""stylesheet"" type=""text/css"" href=""client.css"" />" & _
+        "</head><body bgcolor=""#ffffff""><p>" & _
+        "<font class=""error"">" & _
+        "An error has occurred on this page.<p>" & _
+        "Please go back and <a class=""pageLink"" href=""javascript:history.back();"">try again</a>" & _
+        " or return to the main page to <a class=""pageLink"" href=""forum.aspx"">view all Topics</a>." & _
+        "</font></body></html>")
+
+        ' Clear the error from the server
+        Server.ClearError()
+
+        ' End processing of this page
+        Response.End()
+    End Sub
+
+End Class
