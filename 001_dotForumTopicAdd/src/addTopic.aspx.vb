@@ -44,6 +44,20 @@ Public Class addTopic
         End If
     End Sub
 
+    Public Sub submitter_update(Byval sender As System.Object, ByVal e As System.Web.UI.WebControls.CommandEventArgs)
+        Dim Conn As New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
+        Dim objCommand As New OleDbCommand("INSERT INTO forumTopics (bcTitle, bcDesc, bcOrder, bcLock, bcLastUpdate) VALUES (?, ?, ?, ?, ?)", Conn)
+        objCommand.Parameters.AddWithValue("?", bcTitle.Text)
+        objCommand.Parameters.AddWithValue("?", bcDesc.Text)
+        objCommand.Parameters.AddWithValue("?", CInt(bcOrder.SelectedValue))
+        objCommand.Parameters.AddWithValue("?", bcLock.Checked)
+        objCommand.Parameters.AddWithValue("?", Now())
+        Conn.Open()
+        objCommand.ExecuteNonQuery()
+        Conn.Close()
+        Response.Redirect("topic.aspx")
+    End Sub
+
     Public Sub canceller_update(Byval sender As System.Object, ByVal e As System.Web.UI.WebControls.CommandEventArgs)
         Response.Redirect("topic.aspx")
     End Sub

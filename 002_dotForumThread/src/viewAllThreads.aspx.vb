@@ -17,6 +17,21 @@ Public Class viewAllThreads
     'Declares variables
     Public thisTopicId As Integer
 
+    Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        'bindData, sortData and paging read the topic on every request
+        thisTopicId = CInt(Request.QueryString("id"))
+        If Not Page.IsPostBack Then
+            Dim topicsAdapter As New OleDbDataAdapter
+            topicsAdapter.SelectCommand = New OleDbCommand("SELECT bcId, bcTitle FROM forumTopics ORDER BY bcOrder", New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN")))
+            Dim topicsDataset As New DataSet
+            topicsAdapter.Fill(topicsDataset)
+            listTopics.DataSource = topicsDataset
+            listTopics.DataBind()
+            listTopics.SelectedIndex = listTopics.Items.IndexOf(listTopics.Items.FindByValue(CStr(thisTopicId)))
+            bindData("")
+        End If
+    End Sub
+
     Sub bindData(ByVal sortField As String)
         'This Sub fills the DataGrid
         'If sortField = "" then the sort is defaulted to Date psDate

@@ -23,6 +23,47 @@ Public Class editReply
   Public thisId As Integer
   Public thisTopId As Integer
 
+  Sub Page_Load(sender As Object, e As EventArgs)
+    thisId = CInt(Request.QueryString("id"))
+    If Not Page.IsPostBack Then
+      Dim thisConnection As OleDbConnection = New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
+      Dim thisCmd As OleDbCommand = New OleDbCommand("SELECT psName, psEmail, psSubject, psPost, psDate, psIP, psRelTopId, psRelBcId, bcTitle FROM forumThreads INNER JOIN forumTopics ON bcId = psRelBcId WHERE psId = ?", thisConnection)
+      thisCmd.Parameters.AddWithValue("?", thisId)
+      thisConnection.Open()
+      Dim thisReader As OleDbDataReader = thisCmd.ExecuteReader()
+      thisReader.Read()
+      psName.Text = thisReader("psName")
+      psEmail.Text = thisReader("psEmail")
+      psSubject.Text = thisReader("psSubject")
+      psPost.Text = thisReader("psPost")
+      psDate.Text = thisReader("psDate")
+      psIP.Text = thisReader("psIP")
+      psRelTopId.Value = thisReader("psRelTopId")
+      psRelBcId.Value = thisReader("psRelBcId")
+      bcTitle.Text = thisReader("bcTitle")
+      thisReader.Close()
+      thisConnection.Close()
+      psThreadSubject.Text = myIncludes.getThreadSubject(psRelTopId.Value)
+      deleteLink.CommandArgument = thisId
+    End If
+    ' The hidden field keeps the reply's thread across postbacks.
+    thisTopId = CInt(psRelTopId.Value)
+  End Sub
+
+  Sub submitter_update(sender As Object, e As CommandEventArgs)
+    Dim thisConnection As OleDbConnection = New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
+    Dim thisUpdCmd As OleDbCommand = New OleDbCommand("UPDATE forumThreads SET psName = ?, psEmail = ?, psSubject = ?, psPost = ? WHERE psId = ?", thisConnection)
+    thisUpdCmd.Parameters.AddWithValue("?", psName.Text)
+    thisUpdCmd.Parameters.AddWithValue("?", psEmail.Text)
+    thisUpdCmd.Parameters.AddWithValue("?", psSubject.Text)
+    thisUpdCmd.Parameters.AddWithValue("?", psPost.Text)
+    thisUpdCmd.Parameters.AddWithValue("?", thisId)
+    thisConnection.Open()
+    thisUpdCmd.ExecuteNonQuery()
+    thisConnection.Close()
+    messageCenter.InnerHtml = "Reply successfully updated."
+  End Sub
+
   Sub deleter_update (sender As Object, e As CommandEventArgs)
     Dim thisUpdCmd As OleDbCommand
     Dim thisConnection As OleDbConnection = New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))

@@ -23,6 +23,22 @@ Public pageKeys As String = ".net, asp.net, asp, visual basic, microsoft, elvone
 Public thisThreadId As Integer
 Public thisSortOrder As String
 
+Public Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs)
+    thisThreadId = CInt(Request.QueryString("id"))
+    thisSortOrder = Request.QueryString("or")
+    If Not Page.IsPostBack Then
+        countView()
+        topThreadSubject.Text = myIncludes.getThreadSubject(thisThreadId)
+        replyLink.NavigateUrl = "addReply.aspx?id=" & thisThreadId
+        ' bindData lists in ascending order unless DESC is asked for.
+        If String.Compare(Trim(thisSortOrder), "DESC", True) = 0 Then sortOrder.SelectedValue = "DESC"
+        bindData()
+        ' Every post of the thread carries its topic in psRelBcId.
+        If Not dotForumDisplay.DataSource Is Nothing Then
+            threadLink.NavigateUrl = "topicView.aspx?id=" & dotForumDisplay.DataSource.Tables(0).Rows(0)("psRelBcId")
+        End If
+    End If
+End Sub
 Public Sub bindData()
     Dim safeSortOrder As String = ""
     If Not thisSortOrder Is Nothing Then
@@ -43,7 +59,7 @@ Dim threadsSQL As String = "SELECT psName, psEmail, psSubject, psPost, psDate, p
      ' Fill opens the closed connection itself and closes it again afterwards.
      threadsDA.Fill(threadsDs, "forumThreads")
     If threadsDs.Tables("forumThreads").Rows.Count = 0 Then
-        messageCenter.InnerHtml = "<p>There are currrently no threads in this topic.<p><a class=""menuitem"" href=""index.aspx"">View All Topics</a>"
+        messageCenter.InnerHtml = "<p>There are currrently no threads in this topic.<p><a class=""menuitem"" href=""forum.aspx"">View All Topics</a>"
     Else
         dotForumDisplay.DataSource = threadsDs
         dotForumDisplay.DataBind()

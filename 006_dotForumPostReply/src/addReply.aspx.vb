@@ -22,6 +22,50 @@ Public Class addReply
     Public thisThreadId As Integer
     Public thisTopicId As Integer
 
+    Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        thisThreadId = CInt(Request.QueryString("id"))
+        Dim dotForumConnection As New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
+        Dim topicCommand As New OleDbCommand("SELECT psRelBcId FROM forumThreads WHERE psId = ?", dotForumConnection)
+        topicCommand.Parameters.AddWithValue("?", thisThreadId)
+        dotForumConnection.Open()
+        thisTopicId = CInt(topicCommand.ExecuteScalar())
+        dotForumConnection.Close()
+        If Not Page.IsPostBack Then
+            BindData()
+            topicLink.NavigateUrl = "topicView.aspx?id=" & thisTopicId
+            threadLink.NavigateUrl = "threadView.aspx?id=" & thisThreadId
+        End If
+    End Sub
+
+    Sub submitter_update(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.CommandEventArgs)
+        Dim dotForumConnection As New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
+        Dim replyCommand As New OleDbCommand("INSERT INTO forumThreads (psName, psEmail, psSubject, psPost, psDate, psLastUpdate, psIP, psRelBcId, psRelTopId) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?)", dotForumConnection)
+        replyCommand.Parameters.AddWithValue("?", psName.Text)
+        replyCommand.Parameters.AddWithValue("?", psEmail.Text)
+        replyCommand.Parameters.AddWithValue("?", psSubject.Text)
+        replyCommand.Parameters.AddWithValue("?", psPost.Text)
+        replyCommand.Parameters.AddWithValue("?", Now())
+        replyCommand.Parameters.AddWithValue("?", Now())
+        replyCommand.Parameters.AddWithValue("?", Request.UserHostAddress)
+        replyCommand.Parameters.AddWithValue("?", thisTopicId)
+        replyCommand.Parameters.AddWithValue("?", thisThreadId)
+        dotForumConnection.Open()
+        replyCommand.ExecuteNonQuery()
+        ' The thread and its topic show when they last had a reply.
+        replyCommand.CommandText = "UPDATE forumThreads SET psLastUpdate = ? WHERE psId = ?"
+        replyCommand.Parameters.Clear()
+        replyCommand.Parameters.AddWithValue("?", Now())
+        replyCommand.Parameters.AddWithValue("?", thisThreadId)
+        replyCommand.ExecuteNonQuery()
+        replyCommand.CommandText = "UPDATE forumTopics SET bcLastUpdate = ? WHERE bcId = ?"
+        replyCommand.Parameters.Clear()
+        replyCommand.Parameters.AddWithValue("?", Now())
+        replyCommand.Parameters.AddWithValue("?", thisTopicId)
+        replyCommand.ExecuteNonQuery()
+        dotForumConnection.Close()
+        Response.Redirect("threadView.aspx?id=" & thisThreadId)
+    End Sub
+
     Sub BindData()
         ' thisThreadId must be set before this runs.
         psSubject.Text = "RE: " & myIncludes.getThreadSubject(thisThreadId)

@@ -23,6 +23,45 @@ Public Class editTopic : Inherits Page
 	Protected messageCenter As HtmlGenericControl
 	Public thisId As Integer
 
+    Sub Page_Load(sender As Object, e As EventArgs)
+        thisId = CInt(Request.QueryString("id"))
+        If Not Page.IsPostBack Then
+            Dim myOleDbConnection As New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
+            Dim selectedBc As New OleDbCommand("SELECT bcTitle, bcDesc, bcOrder, bcLock, (SELECT COUNT(*) FROM forumTopics) AS bcCount FROM forumTopics WHERE bcId = ?", myOleDbConnection)
+            selectedBc.Parameters.AddWithValue("?", thisId)
+            myOleDbConnection.Open
+            Dim myReader As OleDbDataReader = selectedBc.ExecuteReader
+            myReader.Read
+            bcTitle.Text = myReader("bcTitle")
+            bcDesc.Text = myReader("bcDesc")
+            bcLock.Checked = myReader("bcLock")
+            ' One position per topic; the topic's own order is offered even where it lies past them.
+            Dim x As Integer
+            For x = 1 To Math.Max(CInt(myReader("bcCount")), CInt(myReader("bcOrder")))
+                bcOrder.Items.Add(CStr(x))
+            Next
+            bcOrder.SelectedValue = CStr(myReader("bcOrder"))
+            myReader.Close
+            myOleDbConnection.Close
+            deleteLink.CommandArgument = thisId
+            threadLink.CommandArgument = thisId
+        End If
+    End Sub
+
+    Sub submitter_update(sender As Object, e As CommandEventArgs)
+        Dim myOleDbConnection As New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
+        Dim updatedBc As New OleDbCommand("UPDATE forumTopics SET bcTitle = ?, bcDesc = ?, bcOrder = ?, bcLock = ? WHERE bcId = ?", myOleDbConnection)
+        updatedBc.Parameters.AddWithValue("?", bcTitle.Text)
+        updatedBc.Parameters.AddWithValue("?", bcDesc.Text)
+        updatedBc.Parameters.AddWithValue("?", CInt(bcOrder.SelectedValue))
+        updatedBc.Parameters.AddWithValue("?", bcLock.Checked)
+        updatedBc.Parameters.AddWithValue("?", thisId)
+        myOleDbConnection.Open
+        updatedBc.ExecuteNonQuery
+        myOleDbConnection.Close
+        messageCenter.InnerHtml = "Topic successfully updated."
+    End Sub
+
     Sub deleter_update(sender As Object, e As CommandEventArgs)
         Dim myOleDbConnection As New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
         Dim deletedBc As OleDbCommand

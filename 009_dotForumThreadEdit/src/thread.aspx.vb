@@ -30,12 +30,76 @@ Public Class editThread
     Protected deleteLink As System.Web.UI.WebControls.LinkButton
     Protected topicLink As System.Web.UI.WebControls.HyperLink
     Protected messageCenter As System.Web.UI.HtmlControls.HtmlGenericControl
-    Protected repliesLink As System.Web.UI.HtmlControls.HtmlGenericControl
+    Protected repliesLink As System.Web.UI.WebControls.LinkButton
     Protected threadLink As System.Web.UI.HtmlControls.HtmlGenericControl
 
     Public thisId As Integer
 
 '=================================================================
+
+    '----------------------------------------------------------------------------------
+    Sub Page_Load(sender As Object, e As EventArgs)
+
+        thisId = CInt(Request.QueryString("id"))
+        If Not Page.IsPostBack Then
+            Dim myConnection As New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
+            Dim myAdapter As New OleDbDataAdapter
+            myAdapter.SelectCommand = New OleDbCommand("SELECT bcId, bcTitle FROM forumTopics ORDER BY bcOrder", myConnection)
+            Dim myDataSet As New DataSet
+            myAdapter.Fill(myDataSet)
+            psRelBcId.DataSource = myDataSet
+            psRelBcId.DataBind()
+
+            Dim myCommand As New OleDbCommand("SELECT psName, psEmail, psSubject, psPost, psDate, psIP, psRelBcId FROM forumThreads WHERE psId = ?", myConnection)
+            myCommand.Parameters.AddWithValue("?", thisId)
+            myConnection.Open
+            Dim myReader As OleDbDataReader = myCommand.ExecuteReader()
+            myReader.Read()
+            psName.Text = myReader("psName")
+            psEmail.Text = myReader("psEmail")
+            psSubject.Text = myReader("psSubject")
+            psPost.Text = myReader("psPost")
+            psDate.Text = myReader("psDate")
+            psIP.Text = myReader("psIP")
+            psRelBcId.SelectedValue = myReader("psRelBcId")
+            myReader.Close()
+            myConnection.Close
+
+            bcTitle.Text = psRelBcId.SelectedItem.Text
+            deleteLink.CommandArgument = thisId
+            repliesLink.CommandArgument = thisId
+        End If
+
+    End Sub
+
+    '----------------------------------------------------------------------------------
+    Sub submitter_update(sender As Object, e As CommandEventArgs)
+
+        Dim myConnection As New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
+        myConnection.Open
+
+        Dim myCommand As New OleDbCommand("UPDATE forumThreads SET psName = ?, psEmail = ?, psSubject = ?, psPost = ?, psRelBcId = ? WHERE psId = ?", myConnection)
+        myCommand.Parameters.AddWithValue("?", psName.Text)
+        myCommand.Parameters.AddWithValue("?", psEmail.Text)
+        myCommand.Parameters.AddWithValue("?", psSubject.Text)
+        myCommand.Parameters.AddWithValue("?", psPost.Text)
+        myCommand.Parameters.AddWithValue("?", psRelBcId.SelectedItem.Value)
+        myCommand.Parameters.AddWithValue("?", thisId)
+        myCommand.ExecuteNonQuery()
+
+        ' The replies carry their thread's topic too, so they move with it.
+        myCommand.CommandText = "UPDATE forumThreads SET psRelBcId = ? WHERE psRelTopId = ?"
+        myCommand.Parameters.Clear()
+        myCommand.Parameters.AddWithValue("?", psRelBcId.SelectedItem.Value)
+        myCommand.Parameters.AddWithValue("?", thisId)
+        myCommand.ExecuteNonQuery()
+
+        myConnection.Close
+
+        bcTitle.Text = psRelBcId.SelectedItem.Text
+        messageCenter.InnerHtml = "Thread successfully updated."
+
+    End Sub
 
     '----------------------------------------------------------------------------------
     Sub deleter_update(sender As Object, e As CommandEventArgs)
@@ -76,7 +140,7 @@ Public Class editThread
     Sub thread_goto(sender As Object, e As CommandEventArgs)
 
 
-        Response.Redirect("threadReplies.aspx?id=" & e.CommandArgument)
+        Response.Redirect("reply.aspx?id=" & e.CommandArgument)
 
     End Sub
 

@@ -40,6 +40,42 @@ Public Class addThread : Inherits Page
 
     ' Page Level Functions
 
+    Public Sub Page_Load(sender As Object, e As EventArgs)
+        thisTopicId = CInt(Request.QueryString("id"))
+    End Sub
+
+    Public Sub submitter_update(sender As Object, e As System.Web.UI.WebControls.CommandEventArgs)
+        Dim missing As String = ""
+        If Trim(psName.Text) = "" Then missing &= "<li>your name"
+        If Trim(psSubject.Text) = "" Then missing &= "<li>a subject"
+        If Trim(psPost.Text) = "" Then missing &= "<li>your post"
+        If missing <> "" Then
+            messageCenter.InnerHtml = "<p>Please enter:<ul>" & missing & "</ul>"
+            Exit Sub
+        End If
+
+        Dim myConnection As New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
+        Dim myCommand As New OleDbCommand("INSERT INTO forumThreads (psName, psEmail, psSubject, psPost, psDate, psLastUpdate, psIP, psRelBcId, psRelTopId) VALUES (?, ?, ?, ?, ?, ?, ?, ?, 0)", myConnection)
+        myCommand.Parameters.AddWithValue("?", psName.Text)
+        myCommand.Parameters.AddWithValue("?", psEmail.Text)
+        myCommand.Parameters.AddWithValue("?", psSubject.Text)
+        myCommand.Parameters.AddWithValue("?", psPost.Text)
+        myCommand.Parameters.AddWithValue("?", Now())
+        myCommand.Parameters.AddWithValue("?", Now())
+        myCommand.Parameters.AddWithValue("?", Request.UserHostAddress)
+        myCommand.Parameters.AddWithValue("?", thisTopicId)
+        myConnection.Open()
+        myCommand.ExecuteNonQuery()
+        ' The topic shows when it last had a new thread.
+        myCommand.CommandText = "UPDATE forumTopics SET bcLastUpdate = ? WHERE bcId = ?"
+        myCommand.Parameters.Clear()
+        myCommand.Parameters.AddWithValue("?", Now())
+        myCommand.Parameters.AddWithValue("?", thisTopicId)
+        myCommand.ExecuteNonQuery()
+        myConnection.Close()
+        Response.Redirect("topicView.aspx?id=" & thisTopicId)
+    End Sub
+
     public Sub canceller_update(sender As Object, e As System.Web.UI.WebControls.CommandEventArgs)
         ' An Integer renders as plain digits, so the query string needs no encoding, e.g. 42
         ' gives "topicView.aspx?id=42".
