@@ -35,7 +35,8 @@ Public Class ReplyAdminPages
 
     <Fact>
     Public Sub EditedReplyShowsInThread()
-        Dim thread = Make.Thread(Make.Topic(Make.Name("Edited")), Make.Name("Edited"))
+        Dim topic = Make.Topic(Make.Name("Edited"))
+        Dim thread = Make.Thread(topic, Make.Name("Edited"))
         Dim reply = Make.Reply(thread, "draft")
         Dim web As New Browser()
         web.Open("editReply.aspx?id=" & reply)
@@ -46,6 +47,9 @@ Public Class ReplyAdminPages
         web.Open("threadView.aspx?id=" & thread)
         Assert.Contains("final text", web.Html)
         Assert.DoesNotContain("text of draft", web.Html)
+        web.Open("editReply.aspx?id=" & reply)
+        web.Click("deleteLink")
+        Assert.Equal("/thread.aspx?id=" & topic, web.Url.PathAndQuery)
     End Sub
 
 End Class

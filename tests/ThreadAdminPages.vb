@@ -16,6 +16,11 @@ Public Class ThreadAdminPages
         Assert.Contains("selected=""selected"" value=""1""", web.Html)
         web.Click("threadLink")
         Assert.Equal("/thread.aspx?id=" & id, web.Url.PathAndQuery)
+        web.Open("edit.aspx?id=" & id)
+        web.Click("deleteLink")
+        Assert.Equal("/topic.aspx", web.Url.AbsolutePath)
+        web.Open("thread.aspx")
+        Assert.DoesNotContain(title, web.Html)
     End Sub
 
     <Fact>
@@ -77,6 +82,10 @@ Public Class ThreadAdminPages
         Assert.Contains(subject, web.Html)
         web.Open("editReply.aspx?id=" & reply)
         Assert.Contains("<span id=""bcTitle"">" & target & "<", web.Html)
+        web.Open("threadEdit.aspx?id=" & thread)
+        web.Click("deleteLink")
+        Assert.Equal("/thread.aspx?id=" & targetId, web.Url.PathAndQuery)
+        Assert.DoesNotContain(subject, web.Html)
     End Sub
 
 End Class
