@@ -39,13 +39,15 @@ Public Class addReply
 
     Sub submitter_update(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.CommandEventArgs)
         Dim dotForumConnection As New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
+        ' One instant for the post and the dates it sets.
+        Dim postDate As DateTime = Now()
         Dim replyCommand As New OleDbCommand("INSERT INTO forumThreads (psName, psEmail, psSubject, psPost, psDate, psLastUpdate, psIP, psRelBcId, psRelTopId) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?)", dotForumConnection)
         replyCommand.Parameters.AddWithValue("?", psName.Text)
         replyCommand.Parameters.AddWithValue("?", psEmail.Text)
         replyCommand.Parameters.AddWithValue("?", psSubject.Text)
         replyCommand.Parameters.AddWithValue("?", psPost.Text)
-        replyCommand.Parameters.AddWithValue("?", Now())
-        replyCommand.Parameters.AddWithValue("?", Now())
+        replyCommand.Parameters.AddWithValue("?", postDate)
+        replyCommand.Parameters.AddWithValue("?", postDate)
         replyCommand.Parameters.AddWithValue("?", Request.UserHostAddress)
         replyCommand.Parameters.AddWithValue("?", thisTopicId)
         replyCommand.Parameters.AddWithValue("?", thisThreadId)
@@ -54,12 +56,12 @@ Public Class addReply
         ' The thread and its topic show when they last had a reply.
         replyCommand.CommandText = "UPDATE forumThreads SET psLastUpdate = ? WHERE psId = ?"
         replyCommand.Parameters.Clear()
-        replyCommand.Parameters.AddWithValue("?", Now())
+        replyCommand.Parameters.AddWithValue("?", postDate)
         replyCommand.Parameters.AddWithValue("?", thisThreadId)
         replyCommand.ExecuteNonQuery()
         replyCommand.CommandText = "UPDATE forumTopics SET bcLastUpdate = ? WHERE bcId = ?"
         replyCommand.Parameters.Clear()
-        replyCommand.Parameters.AddWithValue("?", Now())
+        replyCommand.Parameters.AddWithValue("?", postDate)
         replyCommand.Parameters.AddWithValue("?", thisTopicId)
         replyCommand.ExecuteNonQuery()
         dotForumConnection.Close()

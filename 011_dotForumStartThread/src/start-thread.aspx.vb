@@ -55,13 +55,15 @@ Public Class addThread : Inherits Page
         End If
 
         Dim myConnection As New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
+        ' One instant for the post and the dates it sets.
+        Dim postDate As DateTime = Now()
         Dim myCommand As New OleDbCommand("INSERT INTO forumThreads (psName, psEmail, psSubject, psPost, psDate, psLastUpdate, psIP, psRelBcId, psRelTopId) VALUES (?, ?, ?, ?, ?, ?, ?, ?, 0)", myConnection)
         myCommand.Parameters.AddWithValue("?", psName.Text)
         myCommand.Parameters.AddWithValue("?", psEmail.Text)
         myCommand.Parameters.AddWithValue("?", psSubject.Text)
         myCommand.Parameters.AddWithValue("?", psPost.Text)
-        myCommand.Parameters.AddWithValue("?", Now())
-        myCommand.Parameters.AddWithValue("?", Now())
+        myCommand.Parameters.AddWithValue("?", postDate)
+        myCommand.Parameters.AddWithValue("?", postDate)
         myCommand.Parameters.AddWithValue("?", Request.UserHostAddress)
         myCommand.Parameters.AddWithValue("?", thisTopicId)
         myConnection.Open()
@@ -69,7 +71,7 @@ Public Class addThread : Inherits Page
         ' The topic shows when it last had a new thread.
         myCommand.CommandText = "UPDATE forumTopics SET bcLastUpdate = ? WHERE bcId = ?"
         myCommand.Parameters.Clear()
-        myCommand.Parameters.AddWithValue("?", Now())
+        myCommand.Parameters.AddWithValue("?", postDate)
         myCommand.Parameters.AddWithValue("?", thisTopicId)
         myCommand.ExecuteNonQuery()
         myConnection.Close()
