@@ -24,6 +24,7 @@ Public Class TopicPages
         web.Open("topic.aspx")
         web.Submit(OrderBox(web, firstId), "-1", OrderBox(web, secondId), "-2", "submitter", "Update Order")
         Assert.Contains("Order successfully updated.", web.Html)
+        Assert.Contains("return confirm(", web.Html)
         Assert.True(Make.Before(web.Html, second, first))
         web.Open("forum.aspx")
         Assert.True(Make.Before(web.Html, second, first))
@@ -43,6 +44,16 @@ Public Class TopicPages
         Assert.DoesNotContain(title, web.Html)
         web.Open("threadView.aspx?id=" & thread)
         Assert.Contains("href=""forum.aspx"">View All Topics", web.Html)
+    End Sub
+
+    ' The admin pages' error page shows the error as text, request values in it too.
+    <Fact>
+    Public Sub ErrorPagesShowTheErrorAsText()
+        Dim client As New HttpClient() With {.BaseAddress = New Uri("http://127.0.0.1:8080/")}
+        Assert.Contains("&quot;abc&quot;", client.GetStringAsync("edit.aspx?id=abc").Result)
+        Assert.Contains("&quot;abc&quot;", client.GetStringAsync("editReply.aspx?id=abc").Result)
+        Dim form As New FormUrlEncodedContent({New KeyValuePair(Of String, String)("bcTitle", "Use <b> tags")})
+        Assert.Contains("&lt;b&gt;", client.PostAsync("topicAdd.aspx", form).Result.Content.ReadAsStringAsync().Result)
     End Sub
 
     ' The order box in the row of the topic given.

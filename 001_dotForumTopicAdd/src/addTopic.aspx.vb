@@ -64,7 +64,7 @@ Public Class addTopic
    
     Public Sub Page_Error(Byval sender As Object, ByVal e As EventArgs)
         response.clear()
-        response.write("<html><head><title>Sorry, an Error has occured</title><link rel=""stylesheet"" type=""text/css"" href=""admin.css"" /></head><body bgcolor=""#ffffff""><p><font class=""error"">An Exception error has occurred on this page:<p><p>" & Server.GetLastError.ToString & "<p>Please go back and <a class=""pageLink"" href=""javascript:history.back();"">try again</a>.</body></html>")
+        response.write("<html><head><title>Sorry, an Error has occured</title><link rel=""stylesheet"" type=""text/css"" href=""admin.css"" /></head><body bgcolor=""#ffffff""><p><font class=""error"">An Exception error has occurred on this page:<p><p>" & Server.HtmlEncode(Server.GetLastError.ToString) & "<p>Please go back and <a class=""pageLink"" href=""javascript:history.back();"">try again</a>.</body></html>")
         ' Clearing the error stops ASP.NET from showing its own error page in place of this one.
         server.clearerror
         response.end

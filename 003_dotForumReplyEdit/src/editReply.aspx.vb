@@ -101,7 +101,7 @@ Public Class editReply
       "<body bgcolor=""#ffffff"">" & _
       "<p>" & _
       "<font class=""error"">An Exception error has occurred on this page:<p>" & _
-      "<p>" & Server.GetLastError().ToString() & _
+      "<p>" & Server.HtmlEncode(Server.GetLastError().ToString()) & _
       "<p>Please go back and <a class=""pageLink"" href=""javascript:history.back();"">try again</a>." & _
       "</body></html>")
 

@@ -55,19 +55,22 @@ Partial Public Class viewAllRecords
         dim myCmd as new OleDbCommand("SELECT psRelTopId, psRelBcId FROM forumThreads WHERE psId = ?", myConn)
         myCmd.Parameters.Add("psId", OleDbType.Integer).Value = CInt(e.commandArgument)
         myConn.open
-        dim myReader as OleDbDataReader = myCmd.executereader
-        myReader.read 
-        ' Read before the delete, since these ids choose the redirect target.
-        thisTopId = myReader("psRelTopId") 
-        thisRelBcId = myReader("psRelBcId") 
-        myReader.close
-        Dim queryString As String = "DELETE FROM forumThreads WHERE psId = ?"
-        myCmd.connection = myConn
-        ' The psId parameter added for the SELECT stays on the command, so the DELETE binds the
-        ' same id.
-        myCmd.commandtext = queryString
-        myCmd.executeNonQuery
-        myConn.close
+        Try
+            dim myReader as OleDbDataReader = myCmd.executereader
+            myReader.read 
+            ' Read before the delete, since these ids choose the redirect target.
+            thisTopId = myReader("psRelTopId") 
+            thisRelBcId = myReader("psRelBcId") 
+            myReader.close
+            Dim queryString As String = "DELETE FROM forumThreads WHERE psId = ?"
+            myCmd.connection = myConn
+            ' The psId parameter added for the SELECT stays on the command, so the DELETE binds the
+            ' same id.
+            myCmd.commandtext = queryString
+            myCmd.executeNonQuery
+        Finally
+            myConn.close
+        End Try
         ' Counted after the delete, so the removed post is excluded.
         if myIncludes.countReplies(thisTopId) > 0 then
             response.redirect("reply.aspx?id=" & thisTopId)

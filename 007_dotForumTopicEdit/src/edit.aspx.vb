@@ -95,7 +95,7 @@ Public Class editTopic : Inherits Page
 
     Sub Page_Error(sender As Object, e As EventArgs)
         Response.Clear
-        Response.Write("<html><head><title>Sorry, an Error has occured</title><link rel=""stylesheet"" type=""text/css"" href=""admin.css"" /></head><body bgcolor=""#ffffff""><p><font class=""error"">An Exception error has occurred on this page:<p><p>" & Server.GetLastError().ToString() & "<p>Please go back and <a class=""pageLink"" href=""javascript:history.back();"">try again</a>.</body></html>")
+        Response.Write("<html><head><title>Sorry, an Error has occured</title><link rel=""stylesheet"" type=""text/css"" href=""admin.css"" /></head><body bgcolor=""#ffffff""><p><font class=""error"">An Exception error has occurred on this page:<p><p>" & Server.HtmlEncode(Server.GetLastError().ToString()) & "<p>Please go back and <a class=""pageLink"" href=""javascript:history.back();"">try again</a>.</body></html>")
         ' Clearing the error keeps ASP.NET from replacing this page with its own error page.
         Server.ClearError
         Response.End

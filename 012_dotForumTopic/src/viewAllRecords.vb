@@ -21,20 +21,6 @@ Public Class viewAllRecords : Inherits System.Web.UI.Page
         ' handlers.
         If Not Page.isPostBack Then
             bindData()
-
-            '******************************************************************************
-            'This logic checks to see if a the current posted item is to be deleted.
-            'If it is, the user is prompted with a confirm dialog to confirm deletion.
-            '******************************************************************************
-            Dim dgItem As DataGridItem
-            Dim confirmDelete As ImageButton
-            ' The grid items exist only after bindData, so this loop must come after it.
-            For Each dgItem In dotForumDisplay.Items
-                confirmDelete = CType(dgItem.FindControl("deleter"), ImageButton)
-                ' The browser confirm returns false on cancel, which stops the postback, so
-                ' deleter_update never runs.
-                confirmDelete.Attributes("onClick") = "return confirm('Are you sure you would like to delete this Topic?\nCAUTION: This will also delete all Threads AND Replies in this Topic.')"
-            Next
         End If
     End Sub
 
@@ -56,6 +42,20 @@ Public Class viewAllRecords : Inherits System.Web.UI.Page
         myAdapter.Fill(myDataset)
         dotForumDisplay.DataSource = myDataset
         dotForumDisplay.DataBind()
+            '******************************************************************************
+            'This logic checks to see if a the current posted item is to be deleted.
+            'If it is, the user is prompted with a confirm dialog to confirm deletion.
+            '******************************************************************************
+        Dim dgItem As DataGridItem
+        Dim confirmDelete As ImageButton
+        ' The grid items exist only after DataBind, and each rebind (paging, saving the order)
+        ' makes new ones, so this loop follows it.
+        For Each dgItem In dotForumDisplay.Items
+            confirmDelete = CType(dgItem.FindControl("deleter"), ImageButton)
+            ' The browser confirm returns false on cancel, which stops the postback, so
+            ' deleter_update never runs.
+            confirmDelete.Attributes("onClick") = "return confirm('Are you sure you would like to delete this Topic?\nCAUTION: This will also delete all Threads AND Replies in this Topic.')"
+        Next
             '******************************************************************************
             'This if statement checks to see if the number of Topics are less than the
             'PageSize. If they are then the pager style is not set to visible.
@@ -130,30 +130,33 @@ Public Class viewAllRecords : Inherits System.Web.UI.Page
         Dim PId As String
         Dim POrder As String
 
-            '******************************************************************************
-            'This For Next loop goes through each member of the collection, which just
-            'happens to be datagrid items
-            '******************************************************************************
-        For Each Item In dotForumDisplay.Items
-            ' The hidden bcId field carries each row's key. Only rows on the current page are
-            ' visited.
-            PId = CType(Item.FindControl("bcId"), HtmlControls.HtmlInputHidden).Value
-            POrder = CType(Item.FindControl("bcOrder"), TextBox).Text
-            myCommand.Connection = myConnection
-            myCommand.CommandText = "UPDATE forumTopics SET bcOrder = ? WHERE bcId = ?"
-            ' The same command is reused for every row. Without clearing, parameters from earlier
-            ' rows would pile up ahead of these.
-            myCommand.Parameters.Clear()
-            ' The order must match the placeholders: the new bcOrder for SET first, then bcId for
-            ' WHERE.
-            myCommand.Parameters.AddWithValue("?", POrder)
-            myCommand.Parameters.AddWithValue("?", PId)
-            myCommand.ExecuteNonQuery()
-            ' The message is set inside the loop, so it only appears when at least one row was
-            ' updated.
-            messageCenter.InnerHtml = "Order successfully updated."
-        Next Item
-        myConnection.Close()
+        Try
+                '******************************************************************************
+                'This For Next loop goes through each member of the collection, which just
+                'happens to be datagrid items
+                '******************************************************************************
+            For Each Item In dotForumDisplay.Items
+                ' The hidden bcId field carries each row's key. Only rows on the current page are
+                ' visited.
+                PId = CType(Item.FindControl("bcId"), HtmlControls.HtmlInputHidden).Value
+                POrder = CType(Item.FindControl("bcOrder"), TextBox).Text
+                myCommand.Connection = myConnection
+                myCommand.CommandText = "UPDATE forumTopics SET bcOrder = ? WHERE bcId = ?"
+                ' The same command is reused for every row. Without clearing, parameters from earlier
+                ' rows would pile up ahead of these.
+                myCommand.Parameters.Clear()
+                ' The order must match the placeholders: the new bcOrder for SET first, then bcId for
+                ' WHERE.
+                myCommand.Parameters.AddWithValue("?", POrder)
+                myCommand.Parameters.AddWithValue("?", PId)
+                myCommand.ExecuteNonQuery()
+                ' The message is set inside the loop, so it only appears when at least one row was
+                ' updated.
+                messageCenter.InnerHtml = "Order successfully updated."
+            Next Item
+        Finally
+            myConnection.Close()
+        End Try
         ' Rebinding shows the topics in their new order.
         bindData()
 
