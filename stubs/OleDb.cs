@@ -1,4 +1,4 @@
-// Stand-in for System.Data.OleDb, as stubs/OleDb.vb: the members part 010 calls, handed on to MySqlConnector.
+// Stand-in for System.Data.OleDb, as stubs/OleDb.vb: the members dotForumClientThread calls, handed on to MySqlConnector.
 using MySqlConnector;
 
 namespace System.Data.OleDb
