@@ -42,23 +42,23 @@ Public Class viewAllThreads
         End If
 
         Dim dotForumConnection As New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN")) 'Sets our DSN connection
-        Dim allTopicsSQL As String
+        Dim allThreadsSQL As String
         If thisTopicId <> Nothing Then
-            allTopicsSQL = "SELECT psId, psName, psEmail, Left(psSubject, 80) As psSubject, psDate, psRelBcId, psLastUpdate " & _
+            allThreadsSQL = "SELECT psId, psName, psEmail, Left(psSubject, 80) As psSubject, psDate, psRelBcId, psLastUpdate " & _
                 "FROM forumThreads " & _
                 "WHERE psRelTopId = 0 " & _
                 "AND psRelBcId = " & thisTopicId & _
                 " ORDER BY " & sortField
         Else
-            allTopicsSQL = "SELECT psId, psName, psEmail, Left(psSubject, 80) As psSubject, psDate, psRelBcId, psLastUpdate " & _
+            allThreadsSQL = "SELECT psId, psName, psEmail, Left(psSubject, 80) As psSubject, psDate, psRelBcId, psLastUpdate " & _
                 "FROM forumThreads " & _
                 "WHERE psRelTopId = 0 " & _
                 "ORDER BY " & sortField
         End If
-        Dim allTopicsCMD As New OleDbCommand(allTopicsSQL, dotForumConnection)
+        Dim allThreadsCMD As New OleDbCommand(allThreadsSQL, dotForumConnection)
 
         Dim dotForumAdapter As New OleDbDataAdapter 'Declares a new data adapter (connection to the data source)
-        dotForumAdapter.SelectCommand = allTopicsCMD
+        dotForumAdapter.SelectCommand = allThreadsCMD
         Dim dotForumDataset As New DataSet 'Declares a new dataset (temporary data holder)
         dotForumAdapter.Fill(dotForumDataset) 'Fills the dataSet with data from the dataAdapter
 
