@@ -62,11 +62,10 @@ Partial Public Class viewAllRecords
             thisTopId = myReader("psRelTopId") 
             thisRelBcId = myReader("psRelBcId") 
             myReader.close
-            Dim queryString As String = "DELETE FROM forumThreads WHERE psId = ?"
             myCmd.connection = myConn
             ' The psId parameter added for the SELECT stays on the command, so the DELETE binds the
             ' same id.
-            myCmd.commandtext = queryString
+            myCmd.commandtext = "DELETE FROM forumThreads WHERE psId = ?"
             myCmd.executeNonQuery
         Finally
             myConn.close

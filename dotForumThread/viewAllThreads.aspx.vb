@@ -135,7 +135,7 @@ Public Class viewAllThreads
         dotForumConnection.Dispose()
 
         If myIncludes.countThreads(myTopicId) > 0 Then
-            Response.Redirect("thread.aspx?id=" & CStr(myTopicId))
+            Response.Redirect("thread.aspx?id=" & myTopicId)
         Else
             Response.Redirect("topic.aspx")
         End If

@@ -104,11 +104,8 @@ Public Class editThread
     '----------------------------------------------------------------------------------
     Sub deleter_update(sender As Object, e As CommandEventArgs)
 
-        Dim myDS As String
-        myDS = ConfigurationSettings.AppSettings("forumDSN")
-
         Dim myConnection As OleDbConnection
-        myConnection = New OleDbConnection(myDS)
+        myConnection = New OleDbConnection(ConfigurationSettings.AppSettings("forumDSN"))
 
         'update db:
         myConnection.Open

@@ -38,7 +38,7 @@ Public Class addTopic
             Else
                 ' With no topics, the only position offered is 1.
                 bcOrder.Items.Add("1")
-                bcOrder.SelectedValue = CStr(1)
+                bcOrder.SelectedValue = "1"
             End If
 
         End If
